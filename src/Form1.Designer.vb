@@ -24,6 +24,7 @@ Partial Class Form1
     Friend WithEvents mainPanel As System.Windows.Forms.StatusBarPanel
     Friend WithEvents datepanel As System.Windows.Forms.StatusBarPanel
     Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents btnComment As System.Windows.Forms.Button
     Friend WithEvents MainMenu As System.Windows.Forms.MenuStrip
     Friend WithEvents FileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
@@ -56,6 +57,7 @@ Partial Class Form1
         Me.HelpToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.AboutToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.btnCancel = New System.Windows.Forms.Button
+        Me.btnComment = New System.Windows.Forms.Button
         Me.btnUnpack = New System.Windows.Forms.Button
         Me.btnUnpackAll = New System.Windows.Forms.Button
         Me.btnOpen = New System.Windows.Forms.Button
@@ -177,6 +179,16 @@ Partial Class Form1
         Me.btnCancel.TextAlign = System.Drawing.ContentAlignment.BottomCenter
         Me.btnCancel.UseVisualStyleBackColor = True
         '
+        'btnComment
+        '
+        Me.btnComment.Location = New System.Drawing.Point(285, 26)
+        Me.btnComment.Name = "btnComment"
+        Me.btnComment.Size = New System.Drawing.Size(62, 58)
+        Me.btnComment.TabIndex = 5
+        Me.btnComment.Text = "Comment"
+        Me.btnComment.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.btnComment.UseVisualStyleBackColor = True
+        '
         'btnUnpack
         '
         Me.btnUnpack.Image = My.Resources.Resources.play
@@ -218,6 +230,7 @@ Partial Class Form1
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(673, 312)
         Me.Controls.Add(Me.btnCancel)
+        Me.Controls.Add(Me.btnComment)
         Me.Controls.Add(Me.StatusBar1)
         Me.Controls.Add(Me.btnUnpack)
         Me.Controls.Add(Me.btnUnpackAll)

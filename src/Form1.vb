@@ -99,12 +99,13 @@ Public Class Form1
         Me.Close()
     End Sub
 
-    Private Sub btnComment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnComment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnComment.Click
         If d Is Nothing Then Exit Sub
         MsgBox("Comment: " & d.RARHeader.CmtBuf)
     End Sub
 
     Private Sub btnUnpack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUnpack.Click
+        cancel = False
         Me.Cursor = Cursors.WaitCursor
         StatusBar1.Panels(0).Text = "Working..."
         Try
@@ -136,6 +137,7 @@ Public Class Form1
     End Sub
 
     Private Sub btnUnpackAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUnpackAll.Click
+        cancel = False
         Me.Cursor = Cursors.WaitCursor
         StatusBar1.Panels(0).Text = "Working..."
         Try
@@ -199,6 +201,7 @@ Public Class Form1
     ''' </summary>
     Public Sub EventInProgress(ByVal TotalFileSize As Long, ByVal CurrentFileSize As Long, ByRef bDisposition As Decompressor.RarDisposition)
         If TotalFileSize = 0 Then Exit Sub
+        ConvertedAnonymousMethod1(TotalFileSize, CurrentFileSize)
 
         ' Cancel unpacking?
         If cancel Then

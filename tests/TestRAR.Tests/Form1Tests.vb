@@ -138,6 +138,21 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub ProgressPanelShowsThePercentWritten()
+        Start("sample.rar")
+        D().UnPack("a.txt", Path.Combine(dir, "a.txt"))
+        Assert.Equal("100.00%", form.StatusBar1.Panels(1).Text)
+    End Sub
+
+    <Fact>
+    Public Sub CommentShowsTheArchiveCommentOnlyWhenOneIsOpen()
+        Start(Nothing)
+        Assert.Null(MessageOf(AddressOf form.btnComment.PerformClick))
+        GetType(Form1).GetMethod("OpenFile", Hidden).Invoke(form, {"nested.rar"})
+        Assert.Equal("Comment: Made for testing", MessageOf(AddressOf form.btnComment.PerformClick))
+    End Sub
+
+    <Fact>
     Public Sub DraggedArchiveIsExtractedAndDroppedBackOpensIt()
         Start("nested.rar")
         Dim tmps As String() = {Path.Combine(dir, "sample.rar")}
