@@ -182,6 +182,12 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub HelpFileStandsBesideTheProgram()
+        ' The Help handler opens it by this relative name, from the folder beside TestRAR.exe.
+        Assert.True(File.Exists("FreeRARX.chm"))
+    End Sub
+
+    <Fact>
     Public Sub ExitClosesTheForm()
         Start(Nothing)
         form.ExitToolStripMenuItem.PerformClick()
