@@ -17,7 +17,7 @@ Public Class Form1Tests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         form.Dispose()
-        ' Unpacking is Shared: drop the handlers this form added, so that its cancel flag can't
+        ' Unpacking is Shared: drop the handlers the forms added, so that its cancel flag can't
         ' reach the next test's extraction.
         GetType(RARNET.UnRar.Decompressor).GetField("UnpackingEvent", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
         Directory.Delete(dir, True)
