@@ -61,8 +61,9 @@ Public Class Form1
 
             ' Setup event handlers
             AddHandler d.OnUnpack, New Decompressor.OnUnpackEventHandler(AddressOf EventUnpacked)
-            ' Unpacking is Shared, so this subscription isn't tied to d, and every call to
-            ' OpenFile adds one more handler.
+            ' Unpacking is Shared, so this subscription isn't tied to d: the one from an earlier
+            ' OpenFile is removed first.
+            RemoveHandler Decompressor.Unpacking, New Decompressor.UnpackingEventHandler(AddressOf EventInProgress)
             AddHandler Decompressor.Unpacking, New Decompressor.UnpackingEventHandler(AddressOf EventInProgress)
 
             ' Get information about RAR archive
@@ -85,6 +86,10 @@ Public Class Form1
             MsgBox(ex.Message)
             ' Clearing d lets btnComment_Click treat a failed open as no archive.
             d = Nothing
+            lv.Items.Clear()
+            btnUnpack.Enabled = False
+            btnUnpackAll.Enabled = False
+            btnCancel.Enabled = False
         Finally
             Me.Cursor = Cursors.Default
         End Try
@@ -106,6 +111,7 @@ Public Class Form1
 
     Private Sub btnUnpack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUnpack.Click
         cancel = False
+        SetBusy(True)
         Me.Cursor = Cursors.WaitCursor
         StatusBar1.Panels(0).Text = "Working..."
         Try
@@ -133,11 +139,13 @@ Public Class Form1
             ' Runs even when nothing was selected or an exception occurred.
             StatusBar1.Panels(0).Text = "Done"
             Me.Cursor = Cursors.Default
+            SetBusy(False)
         End Try
     End Sub
 
     Private Sub btnUnpackAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUnpackAll.Click
         cancel = False
+        SetBusy(True)
         Me.Cursor = Cursors.WaitCursor
         StatusBar1.Panels(0).Text = "Working..."
         Try
@@ -148,6 +156,7 @@ Public Class Form1
         Finally
             StatusBar1.Panels(0).Text = "Done"
             Me.Cursor = Cursors.Default
+            SetBusy(False)
         End Try
     End Sub
 
@@ -221,6 +230,21 @@ Public Class Form1
         StatusBar1.Panels(1).Text = Format(CurrentFileSize / TotalFileSize, "percent")
     End Sub
 
+    ' EventInProgress pumps messages, so while an extraction runs only Cancel and Comment stay
+    ' usable, and the window can't be closed.
+    Private Sub SetBusy(ByVal busy As Boolean)
+        btnOpen.Enabled = Not busy
+        btnUnpack.Enabled = Not busy
+        btnUnpackAll.Enabled = Not busy
+        lv.Enabled = Not busy
+        MainMenu.Enabled = Not busy
+    End Sub
+
+    Private Sub Form1_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        ' btnOpen is disabled only while an extraction runs.
+        e.Cancel = Not btnOpen.Enabled
+    End Sub
+
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         cancel = True
     End Sub
@@ -237,8 +261,7 @@ Public Class Form1
     ''' <summary>
     ''' Unpacks a DOS-style timestamp: date in the high 16 bits, time in the low 16. For example, a
     ''' time word of &amp;H6A4E gives hour 13, minute 18 and seconds field 14, which is 13:18:28. A
-    ''' zero month or day field makes the DateTime constructor throw, and OpenFile's Catch then
-    ''' stops the whole listing.
+    ''' stamp with no valid date (a zero month or day, for one) gives 1980-01-01.
     ''' </summary>
     Private Function FromMSDOSTime(ByVal dosTime As UInt32) As DateTime
         Dim msDay As Integer = 0
@@ -262,7 +285,11 @@ Public Class Form1
         ' occur.
         msSecond = (msTime And &H1F) << 1
 
-        Return New DateTime(msYear, msMonth, msDay, msHour, msMinute, msSecond)
+        Try
+            Return New DateTime(msYear, msMonth, msDay, msHour, msMinute, msSecond)
+        Catch ex As ArgumentOutOfRangeException
+            Return New DateTime(1980, 1, 1)
+        End Try
     End Function
 
     ''' <summary>
@@ -305,6 +332,8 @@ Public Class Form1
     End Sub
 
     Private Sub lv_ItemDrag(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemDragEventArgs) Handles lv.ItemDrag
+        ' The drop extracts through EventInProgress, so an earlier Cancel must not stop it.
+        cancel = False
         Dim szFiles(0 To lv.SelectedItems.Count - 1) As String
         Dim szTmps(0 To lv.SelectedItems.Count - 1) As String
 
@@ -353,9 +382,9 @@ Public Class Form1
 
     Private Sub HelpToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpToolStripMenuItem1.Click
         Dim p As New System.Diagnostics.Process
-        ' A relative name is resolved against the current working directory, and the "open" verb
+        ' The help file stands beside the program, whatever the working directory; the "open" verb
         ' uses the shell's file association.
-        Dim st As New ProcessStartInfo("FreeRARX.chm")
+        Dim st As New ProcessStartInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FreeRARX.chm"))
         st.Verb = "open"
         p.StartInfo = st
         p.Start()

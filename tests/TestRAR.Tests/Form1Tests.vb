@@ -52,6 +52,15 @@ Public Class Form1Tests
         End Using
     End Sub
 
+    ' Answers Mono's folder dialog (a DialogForm whose owner is the dialog) with path and OK.
+    Private Shared Function Choose(ByVal f As Form, ByVal path As String) As Boolean
+        Dim owner As FieldInfo = f.GetType().GetField("owner", Hidden)
+        If owner Is Nothing Then Return False
+        CType(owner.GetValue(f), FolderBrowserDialog).SelectedPath = path
+        f.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+        Return True
+    End Function
+
     ' The text of the message box that open shows, closed at once; Nothing when none is shown.
     Private Shared Function MessageOf(ByVal open As Action) As String
         Dim text As String = Nothing
@@ -112,9 +121,20 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub ExtractAllWritesEveryEntryWithItsFolders()
+    Public Sub ExtractAllWritesEveryEntryWithItsFoldersWhileTheFormIsLocked()
         Start("sample.rar")
-        D().UnPackAll(dir)
+        ' EventInProgress lets other clicks run during the extraction: Open, Extract All, the list
+        ' and the menu must be disabled, and closing the window refused.
+        Dim usable As Boolean = False
+        Dim closing As New FormClosingEventArgs(CloseReason.UserClosing, False)
+        AddHandler RARNET.UnRar.Decompressor.Unpacking, Sub()
+                                                             usable = usable Or form.btnOpen.Enabled Or form.btnUnpackAll.Enabled Or form.lv.Enabled Or form.MainMenu.Enabled
+                                                             GetType(Form).GetMethod("OnFormClosing", Hidden).Invoke(form, {closing})
+                                                         End Sub
+        Answer(AddressOf form.btnUnpackAll.PerformClick, Function(f) Choose(f, dir))
+        Assert.False(usable)
+        Assert.True(closing.Cancel)
+        Assert.True(form.btnOpen.Enabled And form.btnUnpackAll.Enabled And form.lv.Enabled And form.MainMenu.Enabled)
         Assert.Equal("hello", File.ReadAllText(Path.Combine(dir, "docs", "b.txt")))
         Assert.True(File.Exists(Path.Combine(dir, "a.txt")))
     End Sub
@@ -182,9 +202,17 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub HelpFileStandsBesideTheProgram()
-        ' The Help handler opens it by this relative name, from the folder beside TestRAR.exe.
-        Assert.True(File.Exists("FreeRARX.chm"))
+    Public Sub HelpFindsTheFileBesideTheProgramFromAnotherFolder()
+        Start(Nothing)
+        Dim home As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = dir
+        Try
+            ' Mono hands no document to a viewer ("Access denied"), but a missing file is error 2.
+            Dim ex As Exception = Record.Exception(AddressOf form.HelpToolStripMenuItem1.PerformClick)
+            Assert.False(TypeOf ex Is ComponentModel.Win32Exception AndAlso CType(ex, ComponentModel.Win32Exception).NativeErrorCode = 2, ex?.Message)
+        Finally
+            Environment.CurrentDirectory = home
+        End Try
     End Sub
 
     <Fact>
