@@ -39,7 +39,7 @@ Namespace UnRar
                 For Each entry As RarArchiveEntry In archive.Entries
                     ' The MS-DOS form holds the years 1980 to 2107; a time outside them, or none, gives
                     ' 1980-01-01.
-                    Dim t As Date = If(entry.LastModifiedTime, New Date(1980, 1, 1))
+                    Dim t As Date = If(entry.LastModifiedTime, Date.MinValue)
                     If t.Year < 1980 OrElse t.Year > 2107 Then t = New Date(1980, 1, 1)
                     Dim r As New RAREntry
                     r.FileName = entry.Key
