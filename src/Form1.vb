@@ -210,7 +210,7 @@ Public Class Form1
     ''' </summary>
     Public Sub EventInProgress(ByVal TotalFileSize As Long, ByVal CurrentFileSize As Long, ByRef bDisposition As Decompressor.RarDisposition)
         If TotalFileSize = 0 Then Exit Sub
-        ConvertedAnonymousMethod1(TotalFileSize, CurrentFileSize)
+        ShowProgress(TotalFileSize, CurrentFileSize)
 
         ' Cancel unpacking?
         If cancel Then
@@ -224,7 +224,7 @@ Public Class Form1
         Application.DoEvents()
     End Sub
 
-    Private Sub ConvertedAnonymousMethod1(ByVal TotalFileSize As Long, ByVal CurrentFileSize As Long)
+    Private Sub ShowProgress(ByVal TotalFileSize As Long, ByVal CurrentFileSize As Long)
         ' Long / Long gives a Double, and the "percent" format multiplies it by 100. For example,
         ' 512 of 2048 shows "25.00%".
         StatusBar1.Panels(1).Text = Format(CurrentFileSize / TotalFileSize, "percent")
