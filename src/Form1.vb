@@ -44,10 +44,9 @@ Public Class Form1
         lv.Columns.Add("Date", 150, HorizontalAlignment.Center)
 
         ' Initialize status bar
-        StatusBar1.Panels(0).Text = ""
-        ' Panel indexes follow the designer order: 0 mainPanel, 1 progressPanel, 2 datepanel.
+        mainPanel.Text = ""
         ' OpenFile replaces this date with the archive size.
-        StatusBar1.Panels(2).Text = Now.ToShortDateString.ToString
+        datepanel.Text = Now.ToShortDateString.ToString
 
         If Not fileToOpen Is Nothing Then OpenFile(fileToOpen)
     End Sub
@@ -80,8 +79,8 @@ Public Class Form1
             btnUnpack.Enabled = True
             btnUnpackAll.Enabled = True
             btnCancel.Enabled = True
-            StatusBar1.Panels(0).Text = szFile
-            StatusBar1.Panels(2).Text = FormatFileSize(d.TotalArchiveSize)
+            mainPanel.Text = szFile
+            datepanel.Text = FormatFileSize(d.TotalArchiveSize)
         Catch ex As Exception
             MsgBox(ex.Message)
             ' Clearing d lets btnComment_Click treat a failed open as no archive.
@@ -113,7 +112,7 @@ Public Class Form1
         cancel = False
         SetBusy(True)
         Me.Cursor = Cursors.WaitCursor
-        StatusBar1.Panels(0).Text = "Working..."
+        mainPanel.Text = "Working..."
         Try
             Select Case lv.SelectedItems.Count
                 Case 0
@@ -137,7 +136,7 @@ Public Class Form1
             MsgBox(ex.Message)
         Finally
             ' Runs even when nothing was selected or an exception occurred.
-            StatusBar1.Panels(0).Text = "Done"
+            mainPanel.Text = "Done"
             Me.Cursor = Cursors.Default
             SetBusy(False)
         End Try
@@ -147,14 +146,14 @@ Public Class Form1
         cancel = False
         SetBusy(True)
         Me.Cursor = Cursors.WaitCursor
-        StatusBar1.Panels(0).Text = "Working..."
+        mainPanel.Text = "Working..."
         Try
             ' Unpack whole archive
             d.UnPackAll(GetPathFolder())
         Catch ex As Exception
             MsgBox(ex.Message)
         Finally
-            StatusBar1.Panels(0).Text = "Done"
+            mainPanel.Text = "Done"
             Me.Cursor = Cursors.Default
             SetBusy(False)
         End Try
@@ -214,9 +213,9 @@ Public Class Form1
 
         ' Cancel unpacking?
         If cancel Then
-            ' Setting the disposition to -1 is how this handler reports a cancel back to the
+            ' Setting the disposition to Cancel is how this handler reports a cancel back to the
             ' decompressor.
-            bDisposition = -1
+            bDisposition = Decompressor.RarDisposition.Cancel
         End If
 
         ' Pumps messages so the Cancel button can be clicked. Any other handler can also run here
@@ -227,7 +226,7 @@ Public Class Form1
     Private Sub ShowProgress(ByVal TotalFileSize As Long, ByVal CurrentFileSize As Long)
         ' Long / Long gives a Double, and the "percent" format multiplies it by 100. For example,
         ' 512 of 2048 shows "25.00%".
-        StatusBar1.Panels(1).Text = Format(CurrentFileSize / TotalFileSize, "percent")
+        progressPanel.Text = Format(CurrentFileSize / TotalFileSize, "percent")
     End Sub
 
     ' EventInProgress pumps messages, so while an extraction runs only Cancel and Comment stay

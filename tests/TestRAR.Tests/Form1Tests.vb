@@ -90,8 +90,8 @@ Public Class Form1Tests
         Dim row As ListViewItem = form.lv.Items(1)
         Assert.Equal("5 B", row.SubItems(1).Text)
         Assert.Equal(stamp.ToShortDateString() & " " & stamp.ToShortTimeString(), row.SubItems(2).Text)
-        Assert.Equal("sample.rar", form.StatusBar1.Panels(0).Text)
-        Assert.Equal(New FileInfo("sample.rar").Length & " B", form.StatusBar1.Panels(2).Text)
+        Assert.Equal("sample.rar", form.mainPanel.Text)
+        Assert.Equal(New FileInfo("sample.rar").Length & " B", form.datepanel.Text)
         Assert.True(form.btnUnpack.Enabled And form.btnUnpackAll.Enabled And form.btnCancel.Enabled)
     End Sub
 
@@ -161,7 +161,7 @@ Public Class Form1Tests
     Public Sub ProgressPanelShowsThePercentWritten()
         Start("sample.rar")
         D().UnPack("a.txt", Path.Combine(dir, "a.txt"))
-        Assert.Equal("100.00%", form.StatusBar1.Panels(1).Text)
+        Assert.Equal("100.00%", form.progressPanel.Text)
     End Sub
 
     <Fact>
@@ -183,7 +183,7 @@ Public Class Form1Tests
         Dim drop As New DragEventArgs(dragObject, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
         Assert.Null(MessageOf(Sub() GetType(Form1).GetMethod("lv_DragDrop", Hidden).Invoke(form, {form.lv, drop})))
         Assert.Equal({"a.txt", "docs/b.txt"}, Names())
-        Assert.Equal(tmps(0), form.StatusBar1.Panels(0).Text)
+        Assert.Equal(tmps(0), form.mainPanel.Text)
     End Sub
 
     <Fact>
