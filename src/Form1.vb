@@ -46,7 +46,7 @@ Public Class Form1
         ' Initialize status bar
         mainPanel.Text = ""
         ' OpenFile replaces this date with the archive size.
-        datepanel.Text = Now.ToShortDateString.ToString
+        datepanel.Text = Now.ToShortDateString
 
         If Not fileToOpen Is Nothing Then OpenFile(fileToOpen)
     End Sub
@@ -71,7 +71,7 @@ Public Class Form1
             For Each r In d.RARFiles
                 lvi = New ListViewItem(r.FileName)
                 lvi.SubItems.Add(FormatFileSize(r.UnpSize))
-                Dim dtm As DateTime = FromMSDOSTime(CType(r.FileTime, UInt32))
+                Dim dtm As DateTime = FromMSDOSTime(r.FileTime)
                 lvi.SubItems.Add(dtm.ToString(CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern) & " " & _
                                  dtm.ToString(CultureInfo.CurrentCulture.DateTimeFormat.ShortTimePattern))
                 lv.Items.Add(lvi)
@@ -302,7 +302,7 @@ Public Class Form1
 
         While (len >= 1024 AndAlso (index + 1) < units.Length)
             index += 1
-            len = CType(Math.Round(CType((len / 1024), Double)), Long)
+            len = CType(Math.Round(len / 1024), Long)
         End While
 
         Return String.Format("{0:0.##} {1}", len, units(index))
